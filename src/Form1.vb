@@ -15,7 +15,7 @@ Partial Public Class Form1
     Public us As New UserSession
     Public htparent As New Hashtable
     ''' <summary>
-    ''' Shared so the Shared certificate callback can read it. It holds hex thumbprints in the form
+    ''' Shared so that every Form1 reads the same list. It holds hex thumbprints in the form
     ''' GetCertHashString returns.
     ''' </summary>
     Public Shared atrustedcerts As New ArrayList
@@ -85,6 +85,11 @@ Partial Public Class Form1
     ''' user accepts the certificate.
     ''' </summary>
     Public scerthash As String = ""
+    ''' <summary>
+    ''' The certificate dialog that getdata shows. The callback fills this form's own instance, as
+    ''' the default instance is made anew on the thread that the callback runs on.
+    ''' </summary>
+    Public dlgCert As New dlgCert
     Public ssession As String = ""
     Public cookies As New CookieContainer
     Public csrftoken As String = ""
@@ -351,11 +356,11 @@ Partial Public Class Form1
     ''' <param name="sslPolicyErrors"></param>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Overloads Shared Function ServerCertificateValidationCallback(ByVal sender As Object, ByVal certificate As X509Certificate2, ByVal chain As X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
+    Overloads Function ServerCertificateValidationCallback(ByVal sender As Object, ByVal certificate As X509Certificate2, ByVal chain As X509Chain, ByVal sslPolicyErrors As System.Net.Security.SslPolicyErrors) As Boolean
         ' The thumbprint is saved before any check so that getdata can store it if the user
-        ' accepts the certificate in dlgCert. The callback is Shared, so it reaches this field and
-        ' atrustedcerts through the default Form1 instance.
-        Form1.scerthash = certificate.GetCertHashString
+        ' accepts the certificate in dlgCert. The callback is bound to the form that made the
+        ' request, so it reaches this form's field whichever thread it runs on.
+        scerthash = certificate.GetCertHashString
         ' Exit Function returns False, so the connection is refused. The dlgCert labels are not
         ' filled on this path. CDate parses the expiry string with the current culture, the same
         ' culture GetExpirationDateString used to format it.
@@ -395,7 +400,7 @@ Partial Public Class Form1
                 dlgCert.lblvalidfrom.Text = "Valid from " & certificate.GetEffectiveDateString & " to " & certificate.GetExpirationDateString
                 dlgCert.lbl256fp.Text = "Thumbprint: " & certificate.Thumbprint
                 dlgCert.lblCertError.Text = "Certificate Errors: " & sslPolicyErrors.ToString
-                Form1.pblock.Visible = True
+                pblock.Visible = True
                 Return True
             End If
 
