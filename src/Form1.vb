@@ -545,9 +545,9 @@ Partial Public Class Form1
                                 If InStr(scolumn, "master.uuid") > 0 Then
                                     Dim afieldvalue2masteruuid() = Split(scolumn, "master.uuid%3D")
                                     Dim fieldvalue2masteruuid = afieldvalue2masteruuid(1)
-                                    ' Every template carrying a master.uuid field is recorded
-                                    ' against UUID, and only the first one found is kept.
-                                    If Not httemplatemapping.ContainsKey(UUID) Then httemplatemapping.Add(UUID, vm.Name)
+                                    ' A template is recorded against UUID only when its
+                                    ' master.uuid is UUID, and only the first one found is kept.
+                                    If fieldvalue2masteruuid = UUID And Not httemplatemapping.ContainsKey(UUID) Then httemplatemapping.Add(UUID, vm.Name)
                                     If Not alistoftemplates.Contains(vm.Name) Then alistoftemplates.Add(vm.Name)
                                 End If
                             Next
@@ -1100,7 +1100,7 @@ Partial Public Class Form1
 
                                                 If Not templater Is Nothing Then
                                                     TV_IC.Invoke(Sub()
-                                                                     replicar = templater.Nodes.Add("OK", "Replica: " & replicafilename(0) & " (Datastore: " & replicafilename(1) & ")", 2)
+                                                                     replicar = templater.Nodes.Add("OK", "Replica: " & sreplicafilename & " (Datastore: " & replicafilename(1) & ")", 2)
                                                                  End Sub)
                                                 End If
                                                 ' Every parent found in this cluster is checked, and
