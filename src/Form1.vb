@@ -901,7 +901,7 @@ Partial Public Class Form1
 
                     Next
                     PictureBox1.Visible = False
-                    TV_IC.ExpandAll()
+                    TV_IC.Invoke(Sub() TV_IC.ExpandAll())
                     ' The master and snapshot view replaces the vCenter view entirely.
                     Exit Sub
                 End If
@@ -939,7 +939,7 @@ Partial Public Class Form1
                     '
                     ' Expand Tree in Case there's a long delay
                     '
-                    vcint.Expand()
+                    TV_IC.Invoke(Sub() vcint.Expand())
 
                     Try
                         For Each thecluster In get_clusters_by_dc(vm.ToString)
@@ -962,7 +962,7 @@ Partial Public Class Form1
                             '
                             ' Expand Tree in Case there's a long delay
                             '
-                            vcint.Expand()
+                            TV_IC.Invoke(Sub() vcint.Expand())
 
                             '
                             ' Populate array of hosts in this cluster
@@ -1189,7 +1189,7 @@ Partial Public Class Form1
 
                                     Dim x As Integer = vcint.Nodes.Count
                                     For i As Integer = 0 To x - 1
-                                        vcint.Nodes.Item(i).Expand()
+                                        TV_IC.Invoke(Sub() vcint.Nodes.Item(i).Expand())
 
                                     Next
                                 Next
