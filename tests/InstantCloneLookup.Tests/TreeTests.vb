@@ -1,0 +1,86 @@
+Imports Instant_Clone_Lookup
+
+''' <summary>Populate Data with both sample stand-ins, its options and the tree's controls.</summary>
+<Collection("program")>
+Public Class TreeTests
+    Private ReadOnly standins As StandIns
+
+    Public Sub New(standins As StandIns)
+        Me.standins = standins
+    End Sub
+
+    Private Function Pool(name As String) As String()
+        Return {"      IC Pool: " & name & " (Master VM: Win10-Gold)(Snapshot Name: Dec-Patch)",
+                "        Template:(Hostname: cp-template-2b7c9a1e) Machine:(it-2b7c9a1e)",
+                "          Replica: cp-replica-5d1f0c3a (Datastore: DS-SSD-02)",
+                "            Parent: cp-parent-8e2a4b6c (Datastore: DS-SSD-01) (Host: esx01.lab.local)",
+                "            Parent: cp-parent-9f3b5c7d (Datastore: DS-SSD-01) (Host: esx02.lab.local)"}
+    End Function
+
+    <Fact>
+    Public Sub PopulateDrawsEachPoolWithItsTemplateReplicaAndParents()
+        Using h As New Harness(standins.Thumbprint)
+            h.Populate(standins.Server)
+            Dim expected = {"Virtual Center: vcsa.lab.local", "  Data Center: DC-East", "    Cluster: Cluster-A"}.Concat(Pool("IC-Finance")).Concat(Pool("IC-HR")).Concat(
+                {"  Data Center: DC-West", "    Cluster: Cluster-B", "      No Instant Clone Pools from " & standins.Server & " Found in this Cluster"})
+            Assert.Equal(expected, h.Tree())
+            Assert.Equal({"Finished: Finished Searching"}, h.Messages)
+            Assert.False(h.Form.PictureBox1.Visible)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ViewByMasterGroupsPoolsWithTheSameMasterAndSnapshot()
+        Using h As New Harness(standins.Thumbprint)
+            h.Form.ViewByMasterVMSnapshotToolStripMenuItem.PerformClick()
+            Assert.False(h.Form.ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.Checked)
+            h.Populate(standins.Server)
+            Dim tree = h.Tree()
+            Assert.Equal({"Horizon Connection Server: " & standins.Server, "  Master VM: Win10-Gold Snapshot: Dec-Patch"}, tree.Take(2))
+            Assert.Equal({"    Instant Clone Pool: IC-Finance", "    Instant Clone Pool: IC-HR"}, tree.Skip(2).OrderBy(Function(l) l))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub UncheckingShowDatacentersLeavesOutThoseWithoutPools()
+        Using h As New Harness(standins.Thumbprint)
+            h.Form.ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.PerformClick()
+            Assert.True(h.Form.ViewByMasterVMSnapshotToolStripMenuItem.Checked)
+            h.Populate(standins.Server)
+            Dim tree = h.Tree()
+            Assert.Equal({"Virtual Center: vcsa.lab.local", "  Data Center: DC-East"}, tree.Where(Function(l) Not l.StartsWith("    ")))
+            Assert.Equal(Pool("IC-Finance").Concat(Pool("IC-HR")), tree.Skip(3))
+            Assert.Equal("Only Showing Datacenters that contain Instant Clone Pools - Go to Options to Change", h.Form.lblstatus.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ExpandAllExpandsAndCollapsesEveryNode()
+        Using h As New Harness(standins.Thumbprint)
+            h.Populate(standins.Server)
+            Dim parents = Function() h.Form.TV_IC.Nodes.Cast(Of TreeNode).SelectMany(AddressOf Descendants).Where(Function(n) n.Nodes.Count > 0).ToList()
+            h.Form.chkExpandAll.Checked = True
+            Assert.All(parents(), Sub(n) Assert.True(n.IsExpanded, n.Text))
+            h.Form.chkExpandAll.Checked = False
+            Assert.All(parents(), Sub(n) Assert.False(n.IsExpanded, n.Text))
+        End Using
+    End Sub
+
+    Private Shared Function Descendants(node As TreeNode) As IEnumerable(Of TreeNode)
+        Return {node}.Concat(node.Nodes.Cast(Of TreeNode).SelectMany(AddressOf Descendants))
+    End Function
+
+    <Fact>
+    Public Sub CopyValueCopiesTheSelectedNode()
+        Using h As New Harness(standins.Thumbprint)
+            h.Populate(standins.Server)
+            Clipboard.SetText("before")
+            h.Form.CopyValueToolStripMenuItem.PerformClick()
+            Assert.Equal("before", Clipboard.GetText())
+            h.Form.TV_IC.SelectedNode = h.Form.TV_IC.Nodes(0).Nodes(0)
+            h.Form.CopyValueToolStripMenuItem.PerformClick()
+            Assert.Equal("Data Center: DC-East", Clipboard.GetText())
+        End Using
+    End Sub
+
+End Class
