@@ -400,7 +400,9 @@ Partial Public Class Form1
                 dlgCert.lblvalidfrom.Text = "Valid from " & certificate.GetEffectiveDateString & " to " & certificate.GetExpirationDateString
                 dlgCert.lbl256fp.Text = "Thumbprint: " & certificate.Thumbprint
                 dlgCert.lblCertError.Text = "Certificate Errors: " & sslPolicyErrors.ToString
-                pblock.Visible = True
+                ' The callback runs on another thread: the icon is shown on the UI thread, which
+                ' may be waiting on this request, so without waiting for it.
+                pblock.BeginInvoke(Sub() pblock.Visible = True)
                 Return True
             End If
 

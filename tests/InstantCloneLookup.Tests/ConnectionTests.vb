@@ -68,7 +68,7 @@ Public Class ConnectionTests
             Assert.Equal({standins.Thumbprint}, Form1.atrustedcerts.ToArray())
             Assert.Equal(standins.Thumbprint, h.Form.Reg_Read(Harness.Key, "TrustedCerts"))
             Assert.True(h.Form.bcs)
-            Assert.True(h.Form.pblock.Visible)
+            h.Pump(Function() h.Form.pblock.Visible)
         End Using
     End Sub
 
