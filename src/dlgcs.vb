@@ -26,18 +26,14 @@ Public Class dlgcs
                 Form1.csrftoken = response.Headers("CSRFToken")
             End Using
             Form1.bcs = True
-            Form1.pbvcconn.Visible = True
-            Form1.pbvcdc.Visible = False
-            Form1.pbvcerror.Visible = False
+            ShowIcon(Form1.pbvcconn, Form1.pbvcdc, Form1.pbvcerror)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         Catch ex As WebException When ex.Status = WebExceptionStatus.TrustFailure
             ' getdata shows the certificate and stores it once trusted, so the next try logs in.
             Form1.getdata(uri, "application/json", "GET", "")
         Catch ex As Exception
-            Form1.pbvcerror.Visible = True
-            Form1.pbvcconn.Visible = False
-            Form1.pbvcdc.Visible = False
+            ShowIcon(Form1.pbvcerror, Form1.pbvcconn, Form1.pbvcdc)
             MsgBox("Unable to log in to " & Form1.horizonserver & ": " & ex.Message, MsgBoxStyle.Exclamation, "Login Failed")
         End Try
     End Sub

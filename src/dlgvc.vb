@@ -8,15 +8,11 @@ Public Class dlgvc
             Form1.conn = Form1.c.Connect("https://" & Form1.svc & "/sdk")
             Form1.us = Form1.c.Login(txtuser.Text, txtpw.Text)
             Form1.bvc = True
-            Form1.pbvgood.Visible = True
-            Form1.pbvdis.Visible = False
-            Form1.pbverror.Visible = False
+            ShowIcon(Form1.pbvgood, Form1.pbvdis, Form1.pbverror)
             Me.DialogResult = System.Windows.Forms.DialogResult.OK
             Me.Close()
         Catch ex As Exception
-            Form1.pbverror.Visible = True
-            Form1.pbvgood.Visible = False
-            Form1.pbvdis.Visible = False
+            ShowIcon(Form1.pbverror, Form1.pbvgood, Form1.pbvdis)
             MsgBox("Unable to connect to " & Form1.svc & ": " & ex.Message, MsgBoxStyle.Exclamation, "Login Failed")
         End Try
     End Sub

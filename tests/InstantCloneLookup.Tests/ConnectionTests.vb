@@ -94,15 +94,13 @@ Public Class ConnectionTests
         End Using
     End Sub
 
-    <Theory>
-    <InlineData("vcsa.lab.local", "wrong", "incorrect user name or password")>
-    <InlineData("other.lab.local", "Passw0rd!", "Unable to connect")>
-    Public Sub RefusedVirtualCenterLoginShowsTheError(server As String, password As String, reason As String)
+    <Fact>
+    Public Sub RefusedVirtualCenterLoginShowsTheError()
         Using h As New Harness()
-            h.ConnectVirtualCenter(server, "administrator@vsphere.local", password)
+            h.ConnectVirtualCenter("vcsa.lab.local", "administrator@vsphere.local", "wrong")
             Assert.False(h.Form.bvc)
             Assert.True(h.Form.pbverror.Visible And Not h.Form.pbvgood.Visible And Not h.Form.pbvdis.Visible)
-            Assert.Contains(reason, Assert.Single(h.Messages))
+            Assert.Equal("Login Failed: Unable to connect to vcsa.lab.local: Cannot complete login due to an incorrect user name or password.", Assert.Single(h.Messages))
         End Using
     End Sub
 

@@ -106,28 +106,23 @@ Public Class Harness
 
     ''' <summary>Connect to Server with dlgcs answered; a refused login cancels the dialog.</summary>
     Public Sub ConnectServer(server As String, user As String, password As String)
-        Dim dialog = MyProject.Forms.dlgcs
-        Form.txtConnServer.Text = server
-        WhenShown(dialog, Sub()
-                              dialog.txtuser.Text = user
-                              dialog.txtpw.Text = password
-                              dialog.OK_Button.PerformClick()
-                              If dialog.Visible Then dialog.Cancel_Button.PerformClick()
-                          End Sub)
-        Form.cmdRefreshApps.PerformClick()
+        Connect(Form.txtConnServer, Form.cmdRefreshApps, MyProject.Forms.dlgcs, server, user, password)
     End Sub
 
-    ''' <summary>The second Connect to Server with dlgvc answered; a refused login cancels it.</summary>
+    ''' <summary>The second Connect to Server, with dlgvc answered the same way.</summary>
     Public Sub ConnectVirtualCenter(server As String, user As String, password As String)
-        Dim dialog = MyProject.Forms.dlgvc
-        Form.txtvc.Text = server
+        Connect(Form.txtvc, Form.cmdconnectvc, MyProject.Forms.dlgvc, server, user, password)
+    End Sub
+
+    Private Sub Connect(address As TextBox, button As Button, dialog As dlglogin, server As String, user As String, password As String)
+        address.Text = server
         WhenShown(dialog, Sub()
                               dialog.txtuser.Text = user
                               dialog.txtpw.Text = password
                               dialog.OK_Button.PerformClick()
                               If dialog.Visible Then dialog.Cancel_Button.PerformClick()
                           End Sub)
-        Form.cmdconnectvc.PerformClick()
+        button.PerformClick()
     End Sub
 
     ''' <summary>Logs in to both sample stand-ins and presses Populate Data once it is enabled.</summary>

@@ -11,6 +11,7 @@ Public Class ProgramTests
     Public Sub StartShowsTheWindowAndLoadsTheStoredThumbprints(stored As String, expected As String())
         Using h As New Harness(stored:=stored)
             Assert.Equal(expected, Form1.atrustedcerts.ToArray())
+            Assert.Equal(Net.SecurityProtocolType.Tls11 Or Net.SecurityProtocolType.Tls12, Net.ServicePointManager.SecurityProtocol)
             Assert.Equal({"File", "Options"}, h.Form.MenuStrip1.Items.Cast(Of ToolStripItem).Select(Function(i) i.Text))
             Assert.Equal(10, h.Form.ICImageList.Images.Count)
             Assert.True(h.Form.ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.Checked And h.Form.bshowalldcs)
