@@ -16,6 +16,7 @@ Public Class ConnectionTests
             h.ConnectServer(standins.Server, "LAB\administrator", "Passw0rd!")
             Assert.True(h.Form.bcs)
             Assert.Matches("^[0-9a-f]{32}$", h.Form.csrftoken)
+            Assert.Equal(1, h.Form.cookies.Count)
             Assert.True(h.Form.pbvcconn.Visible And Not h.Form.pbvcdc.Visible And Not h.Form.pbvcerror.Visible)
             Assert.True(h.Form.Timer1.Enabled)
             h.Form.getpools()
