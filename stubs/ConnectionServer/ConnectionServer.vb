@@ -77,8 +77,9 @@ Module ConnectionServer
             End Using
         Catch ex As Exception
             Console.WriteLine("Connection dropped: " & ex.Message)
+        Finally
+            client.Close()
         End Try
-        client.Close()
     End Sub
 
     Private Function Answer(method As String, url As Uri, headers As Dictionary(Of String, String), body As String, ByRef status As String, ByRef extra As String) As String
