@@ -890,6 +890,8 @@ Partial Public Class Form1
                             TV_IC.Invoke(Sub()
                                              masterr = serverint.Nodes.Add("Master VM: " & smastervm & " Snapshot: " & ssnapshot, "Master VM: " & smastervm & " Snapshot: " & ssnapshot, 2, 2)
                                          End Sub)
+                        Else
+                            masterr = serverint.Nodes("Master VM: " & smastervm & " Snapshot: " & ssnapshot)
                         End If
                         For Each p In apools
                             Dim apool = Split(p, "|")
@@ -934,6 +936,7 @@ Partial Public Class Form1
                     alistoftemplates.Clear()
                     alistofparents.Clear()
                     dicparents.Clear()
+                    Dim idcpools As Integer = myarray.Count
 
                     TV_IC.Invoke(Sub()
                                      dc = vcint.Nodes.Add("Data Center: " & vm, "Data Center: " & vm, 3, 3)
@@ -1150,21 +1153,6 @@ Partial Public Class Form1
 
                                     End If
 
-                                    ' This is checked once per pool. While no pool of this cluster
-                                    ' has matched, the datacenter node is removed unless all
-                                    ' datacenters are to be shown.
-                                    If bmappedtemplate = False Then
-                                        If bshowalldcs = True Then
-                                            lblstatus.Text = "Showing All Datacenters - Go to Options to Change"
-                                        Else
-                                            '
-                                            ' If bshowalldcs is false, they didn't want a datacenter displayed if no clusters.  Remove DC node.
-                                            '
-                                            lblstatus.Text = "Only Showing Datacenters that contain Instant Clone Pools - Go to Options to Change"
-                                            dc.Remove()
-                                        End If
-                                    End If
-
                                     '
                                     ' One last step - let's find all the orphaned parents/replicas/templates. (ones that no longer have a desktop pool)
                                     '
@@ -1212,6 +1200,20 @@ Partial Public Class Form1
                     Catch ex As Exception
                         MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Enumerating Clusters")
                     End Try
+
+                    ' When none of this datacenter's clusters has matched a pool, the
+                    ' datacenter node is removed unless all datacenters are to be shown.
+                    If myarray.Count = idcpools Then
+                        If bshowalldcs = True Then
+                            lblstatus.Text = "Showing All Datacenters - Go to Options to Change"
+                        Else
+                            '
+                            ' If bshowalldcs is false, they didn't want a datacenter displayed if no clusters.  Remove DC node.
+                            '
+                            lblstatus.Text = "Only Showing Datacenters that contain Instant Clone Pools - Go to Options to Change"
+                            dc.Remove()
+                        End If
+                    End If
 
                 Next
             Catch ex As Exception

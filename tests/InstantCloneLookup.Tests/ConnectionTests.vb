@@ -20,7 +20,7 @@ Public Class ConnectionTests
             Assert.True(h.Form.pbvcconn.Visible And Not h.Form.pbvcdc.Visible And Not h.Form.pbvcerror.Visible)
             Assert.True(h.Form.Timer1.Enabled)
             h.Form.getpools()
-            Assert.Equal({"IC-Finance|pool-finance", "IC-HR|pool-hr"}, h.Form.apools.ToArray())
+            Assert.Equal({"IC-Finance|pool-finance", "IC-HR|pool-hr", "IC-Support|pool-support"}, h.Form.apools.ToArray())
         End Using
     End Sub
 
@@ -111,7 +111,7 @@ Public Class ConnectionTests
             h.ConnectVirtualCenter("vcsa.lab.local", "administrator@vsphere.local", "Passw0rd!")
             Dim master = "42001a2b-1c3d-4e5f-8a9b-000000000001"
             Assert.Equal({"DC-East", "DC-West"}, h.Form.get_datacenters().ToArray())
-            Assert.Equal({"Cluster-A"}, h.Form.get_clusters_by_dc("DC-East").ToArray())
+            Assert.Equal({"Cluster-A", "Cluster-C"}, h.Form.get_clusters_by_dc("DC-East").ToArray())
             Assert.Equal({"esx01.lab.local", "esx02.lab.local"}, h.Form.get_hosts_by_cluster("Cluster-A").ToArray())
             Assert.Equal({"esx01.lab.local", "esx02.lab.local"}, h.Form.hthosts.Values.Cast(Of String).OrderBy(Function(n) n))
             Assert.Equal({"cp-parent-9f3b5c7d"}, h.Form.get_parent_byhost("esx02.lab.local").ToArray())

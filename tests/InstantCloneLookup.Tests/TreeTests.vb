@@ -17,11 +17,19 @@ Public Class TreeTests
                 "            Parent: cp-parent-9f3b5c7d (Datastore: DS-SSD-01) (Host: esx02.lab.local)"}
     End Function
 
+    ''' <summary>The virtual center and DC-East, whose Cluster-C holds no pool.</summary>
+    Private Function East() As IEnumerable(Of String)
+        Return {"Virtual Center: vcsa.lab.local", "  Data Center: DC-East", "    Cluster: Cluster-A"}.Concat(Pool("IC-Finance")).Concat(Pool("IC-HR")).Concat(
+            {"      IC Pool: IC-Support (Master VM: Win7-Gold)(Snapshot Name: Legacy)",
+             "        Template:(Hostname: cp-template-1a0b2c3d) Machine:(it-1a0b2c3d)",
+             "    Cluster: Cluster-C", "      No Instant Clone Pools from " & standins.Server & " Found in this Cluster"})
+    End Function
+
     <Fact>
     Public Sub PopulateDrawsEachPoolWithItsTemplateReplicaAndParents()
         Using h As New Harness(standins.Thumbprint)
             h.Populate(standins.Server)
-            Dim expected = {"Virtual Center: vcsa.lab.local", "  Data Center: DC-East", "    Cluster: Cluster-A"}.Concat(Pool("IC-Finance")).Concat(Pool("IC-HR")).Concat(
+            Dim expected = East().Concat(
                 {"  Data Center: DC-West", "    Cluster: Cluster-B", "      No Instant Clone Pools from " & standins.Server & " Found in this Cluster"})
             Assert.Equal(expected, h.Tree())
             Assert.Equal({"Finished: Finished Searching"}, h.Messages)
@@ -35,9 +43,10 @@ Public Class TreeTests
             h.Form.ViewByMasterVMSnapshotToolStripMenuItem.PerformClick()
             Assert.False(h.Form.ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.Checked)
             h.Populate(standins.Server)
-            Dim tree = h.Tree()
-            Assert.Equal({"Horizon Connection Server: " & standins.Server, "  Master VM: Win10-Gold Snapshot: Dec-Patch"}, tree.Take(2))
-            Assert.Equal({"    Instant Clone Pool: IC-Finance", "    Instant Clone Pool: IC-HR"}, tree.Skip(2).OrderBy(Function(l) l))
+            ' The pools come in Hashtable order, IC-Finance, IC-Support, IC-HR, so the pairs interleave.
+            Assert.Equal({"Horizon Connection Server: " & standins.Server, "  Master VM: Win10-Gold Snapshot: Dec-Patch",
+                          "    Instant Clone Pool: IC-Finance", "    Instant Clone Pool: IC-HR",
+                          "  Master VM: Win7-Gold Snapshot: Legacy", "    Instant Clone Pool: IC-Support"}, h.Tree())
         End Using
     End Sub
 
@@ -47,9 +56,7 @@ Public Class TreeTests
             h.Form.ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.PerformClick()
             Assert.True(h.Form.ViewByMasterVMSnapshotToolStripMenuItem.Checked)
             h.Populate(standins.Server)
-            Dim tree = h.Tree()
-            Assert.Equal({"Virtual Center: vcsa.lab.local", "  Data Center: DC-East"}, tree.Where(Function(l) Not l.StartsWith("    ")))
-            Assert.Equal(Pool("IC-Finance").Concat(Pool("IC-HR")), tree.Skip(3))
+            Assert.Equal(East(), h.Tree())
             Assert.Equal("Only Showing Datacenters that contain Instant Clone Pools - Go to Options to Change", h.Form.lblstatus.Text)
         End Using
     End Sub
