@@ -802,8 +802,8 @@ Partial Public Class Form1
             Dim apool = Split(p, "|")
             get_desktops(apool(1))
         Next
-        ' poptree runs on this worker thread, and node creation is marshalled back to TV_IC
-        ' through Invoke.
+        ' poptree runs on this worker thread, and every control it touches, message boxes
+        ' included, is reached through Invoke.
         t.Start()
 
     End Sub
@@ -848,7 +848,7 @@ Partial Public Class Form1
 
         Try
 
-            TV_IC.Nodes.Clear()
+            TV_IC.Invoke(Sub() TV_IC.Nodes.Clear())
             Dim vcint As New TreeNode
             Dim dc As New TreeNode
             Dim poolr As New TreeNode
@@ -867,7 +867,7 @@ Partial Public Class Form1
             Try
 
                 If bviewbymastersnap = True Then
-                    lblstatus.Text = "Showing Mapping of Pools to Master VM and Snapshot - Go to Options to Change"
+                    Invoke(Sub() lblstatus.Text = "Showing Mapping of Pools to Master VM and Snapshot - Go to Options to Change")
                     '
                     '  Add Connection Server
                     '
@@ -904,13 +904,13 @@ Partial Public Class Form1
                         Next
 
                     Next
-                    PictureBox1.Visible = False
+                    Invoke(Sub() PictureBox1.Visible = False)
                     TV_IC.Invoke(Sub() TV_IC.ExpandAll())
                     ' The master and snapshot view replaces the vCenter view entirely.
                     Exit Sub
                 End If
             Catch ex As Exception
-                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Mapping Master VM and Snapshot")
+                Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Mapping Master VM and Snapshot"))
             End Try
 
             Try
@@ -919,7 +919,7 @@ Partial Public Class Form1
                              End Sub)
 
             Catch ex As Exception
-                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Virtual Center")
+                Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Virtual Center"))
             End Try
 
             Try
@@ -998,7 +998,7 @@ Partial Public Class Form1
                                 Next
                             Catch ex As Exception
 
-                                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Parents and Replicas by Host")
+                                Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Parents and Replicas by Host"))
                             End Try
                             '
                             '  If we map a template to a desktop pool, we'll set bmappedtemplate to True
@@ -1051,7 +1051,7 @@ Partial Public Class Form1
                                             Next
 
                                         Catch ex As Exception
-                                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error getting desktops for pool" & vmdesktop)
+                                            Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error getting desktops for pool" & vmdesktop))
                                         End Try
 
                                         '
@@ -1063,7 +1063,7 @@ Partial Public Class Form1
                                                 get_templates_byhost(templatehost, ahtuuid)
                                             Next
                                         Catch ex As Exception
-                                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Templates by Host: " & templatehost)
+                                            Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Templates by Host: " & templatehost))
                                         End Try
                                         '
                                         '  Now populate TV_IC....
@@ -1076,7 +1076,7 @@ Partial Public Class Form1
                                                          End Sub)
 
                                         Catch ex As Exception
-                                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Master and Snapshot for Pool")
+                                            Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Master and Snapshot for Pool"))
                                         End Try
 
                                         Dim stmplatevm As String = httemplatemapping.Item(ahtuuid)
@@ -1093,7 +1093,7 @@ Partial Public Class Form1
                                             If alistoftemplates.Contains(stmplatevm) Then alistoftemplates.Remove(stmplatevm)
                                         Catch ex As Exception
 
-                                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Mapping Template to Pool")
+                                            Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Mapping Template to Pool"))
                                         End Try
 
                                         Try
@@ -1148,7 +1148,7 @@ Partial Public Class Form1
                                             Next
 
                                         Catch ex As Exception
-                                            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Mapping Replica to Pool")
+                                            Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Mapping Replica to Pool"))
                                         End Try
 
                                     End If
@@ -1185,7 +1185,7 @@ Partial Public Class Form1
                                 Next
 
                             Catch ex As Exception
-                                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Processing Pools")
+                                Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Processing Pools"))
                             End Try
 
                             ' Clusters with no matching pool still get a child node explaining
@@ -1198,26 +1198,26 @@ Partial Public Class Form1
                         Next
 
                     Catch ex As Exception
-                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Enumerating Clusters")
+                        Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Enumerating Clusters"))
                     End Try
 
                     ' When none of this datacenter's clusters has matched a pool, the
                     ' datacenter node is removed unless all datacenters are to be shown.
                     If myarray.Count = idcpools Then
                         If bshowalldcs = True Then
-                            lblstatus.Text = "Showing All Datacenters - Go to Options to Change"
+                            Invoke(Sub() lblstatus.Text = "Showing All Datacenters - Go to Options to Change")
                         Else
                             '
                             ' If bshowalldcs is false, they didn't want a datacenter displayed if no clusters.  Remove DC node.
                             '
-                            lblstatus.Text = "Only Showing Datacenters that contain Instant Clone Pools - Go to Options to Change"
-                            dc.Remove()
+                            Invoke(Sub() lblstatus.Text = "Only Showing Datacenters that contain Instant Clone Pools - Go to Options to Change")
+                            TV_IC.Invoke(Sub() dc.Remove())
                         End If
                     End If
 
                 Next
             Catch ex As Exception
-                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Enumerating all DCs")
+                Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Enumerating all DCs"))
             End Try
 
             ' This is reached when no pool matched any cluster in any datacenter.
@@ -1226,11 +1226,11 @@ Partial Public Class Form1
                                  poolr = vcint.Nodes.Add("OK", "No Instant Clone Pools Found in this Virtual Center", 1, 1)
                              End Sub)
             End If
-            PictureBox1.Visible = False
+            Invoke(Sub() PictureBox1.Visible = False)
 
-            MsgBox("Finished Searching", MsgBoxStyle.Information, "Finished")
+            Invoke(Sub() MsgBox("Finished Searching", MsgBoxStyle.Information, "Finished"))
         Catch ex As Exception
-            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Popolating Tree")
+            Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Popolating Tree"))
         End Try
 
 

@@ -130,6 +130,8 @@ Public Class Harness
         ConnectServer(server, "LAB\administrator", "Passw0rd!")
         ConnectVirtualCenter("vcsa.lab.local", "administrator@vsphere.local", "Passw0rd!")
         Pump(Function() Form.cmdPopTree.Enabled)
+        ' Populate's worker must reach every control through Invoke.
+        Control.CheckForIllegalCrossThreadCalls = True
         Form.cmdPopTree.PerformClick()
         Pump(Function() Not Form.t.IsAlive)
     End Sub
@@ -150,6 +152,7 @@ Public Class Harness
 
     Public Sub Dispose() Implements IDisposable.Dispose
         watcher.Dispose()
+        Control.CheckForIllegalCrossThreadCalls = False
         MyProject.Forms.Form1 = Nothing
     End Sub
 End Class
