@@ -1079,8 +1079,10 @@ Partial Public Class Form1
                                             Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Getting Master and Snapshot for Pool"))
                                         End Try
 
-                                        Dim stmplatevm As String = httemplatemapping.Item(ahtuuid)
-                                        Dim stemplatehost As String = httemplates.Item(stmplatevm)
+                                        ' A pool whose master has no UUID or no template gets an
+                                        ' empty template node.
+                                        Dim stmplatevm As String = If(ahtuuid Is Nothing, Nothing, httemplatemapping.Item(ahtuuid))
+                                        Dim stemplatehost As String = If(stmplatevm Is Nothing, Nothing, httemplates.Item(stmplatevm))
 
                                         Try
 
@@ -1101,7 +1103,7 @@ Partial Public Class Form1
                                                 Dim replicafilename = Split(ev, "|")
                                                 Dim sreplicafilename As String = ""
                                                 sreplicafilename = htreplicatoname(replicafilename(0))
-                                                If alistofreplicas.Contains(replicafilename(0)) Then alistofreplicas.Remove(replicafilename(0))
+                                                If alistofreplicas.Contains(sreplicafilename) Then alistofreplicas.Remove(sreplicafilename)
 
                                                 If Not templater Is Nothing Then
                                                     TV_IC.Invoke(Sub()
@@ -1124,8 +1126,8 @@ Partial Public Class Form1
                                                 Dim colguid2replica As New ArrayList
                                                 ' The key here is the replica UUID, the same key
                                                 ' get_parent_VM_Details used when filling
-                                                ' dicparents.
-                                                colguid2replica = dicparents(sreplica)
+                                                ' dicparents. A replica without parents has none.
+                                                If dicparents.ContainsKey(sreplica) Then colguid2replica = dicparents(sreplica)
 
 
                                                 For Each pistring In colguid2replica

@@ -20,7 +20,7 @@ Public Class ConnectionTests
             Assert.True(h.Form.pbvcconn.Visible And Not h.Form.pbvcdc.Visible And Not h.Form.pbvcerror.Visible)
             Assert.True(h.Form.Timer1.Enabled)
             h.Form.getpools()
-            Assert.Equal({"IC-Finance|pool-finance", "IC-HR|pool-hr", "IC-Support|pool-support"}, h.Form.apools.ToArray())
+            Assert.Equal({"IC-Finance|pool-finance", "IC-HR|pool-hr", "IC-Support|pool-support", "IC-Lab|pool-lab"}, h.Form.apools.ToArray())
         End Using
     End Sub
 

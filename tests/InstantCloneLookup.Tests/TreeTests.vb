@@ -17,11 +17,14 @@ Public Class TreeTests
                 "            Parent: cp-parent-9f3b5c7d (Datastore: DS-SSD-01) (Host: esx02.lab.local)"}
     End Function
 
-    ''' <summary>The virtual center and DC-East, whose Cluster-C holds no pool.</summary>
+    ''' <summary>The virtual center and DC-East, whose Cluster-C holds no pool. IC-Support's replica has
+    ''' no parents left and IC-Lab's master has no template yet.</summary>
     Private Function East() As IEnumerable(Of String)
         Return {"Virtual Center: vcsa.lab.local", "  Data Center: DC-East", "    Cluster: Cluster-A"}.Concat(Pool("IC-Finance")).Concat(Pool("IC-HR")).Concat(
             {"      IC Pool: IC-Support (Master VM: Win7-Gold)(Snapshot Name: Legacy)",
              "        Template:(Hostname: cp-template-1a0b2c3d) Machine:(it-1a0b2c3d)",
+             "          Replica: cp-replica-3c4d5e6f (Datastore: DS-SSD-02)",
+             "      IC Pool: IC-Lab (Master VM: Win11-Gold)(Snapshot Name: Pilot)", "        Template:(Hostname: ) Machine:()",
              "    Cluster: Cluster-C", "      No Instant Clone Pools from " & standins.Server & " Found in this Cluster"})
     End Function
 
@@ -43,10 +46,11 @@ Public Class TreeTests
             h.Form.ViewByMasterVMSnapshotToolStripMenuItem.PerformClick()
             Assert.False(h.Form.ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.Checked)
             h.Populate(standins.Server)
-            ' The pools come in Hashtable order, IC-Finance, IC-Support, IC-HR, so the pairs interleave.
+            ' The pools come in Hashtable order, IC-Finance, IC-Support, IC-HR, IC-Lab, so the pairs interleave.
             Assert.Equal({"Horizon Connection Server: " & standins.Server, "  Master VM: Win10-Gold Snapshot: Dec-Patch",
                           "    Instant Clone Pool: IC-Finance", "    Instant Clone Pool: IC-HR",
-                          "  Master VM: Win7-Gold Snapshot: Legacy", "    Instant Clone Pool: IC-Support"}, h.Tree())
+                          "  Master VM: Win7-Gold Snapshot: Legacy", "    Instant Clone Pool: IC-Support",
+                          "  Master VM: Win11-Gold Snapshot: Pilot", "    Instant Clone Pool: IC-Lab"}, h.Tree())
         End Using
     End Sub
 
