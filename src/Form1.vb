@@ -265,9 +265,9 @@ Partial Public Class Form1
                     Dim aclusterpath = Split(snappath, "/")
                     Dim clustersize As Integer = aclusterpath.Length - 1
                     snappath = aclusterpath(clustersize)
-                    ' The tables are keyed by pool name, and the first value wins. Nothing in this
-                    ' class clears htuuid, hticclustername or htmasterandshapshot, so those values
-                    ' persist for the life of the form.
+                    ' The tables are keyed by pool name, and the first value wins. cmdPopTree_Click
+                    ' clears htuuid, hticclustername and htmasterandshapshot before it reads the
+                    ' pools again.
                     If Not hticclustername.Contains(pname) Then hticclustername.Add(pname, ahostpath(hosptsize))
                     If Not htmasterandshapshot.ContainsKey(pname) Then htmasterandshapshot.Add(pname, parentvmpath & "|" & snappath)
             End Select
@@ -792,6 +792,9 @@ Partial Public Class Form1
 
         TV_IC.Nodes.Clear()
         apools.Clear()
+        htuuid.Clear()
+        hticclustername.Clear()
+        htmasterandshapshot.Clear()
         chkExpandAll.CheckState = CheckState.Unchecked
         PictureBox1.Visible = True
         t = New Threading.Thread(AddressOf poptree)

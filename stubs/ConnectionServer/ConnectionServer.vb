@@ -1,8 +1,8 @@
 ' Stand-in for the Connection Server's REST API (/view-vlsi/rest/v1/), a server that is not to be had
 ' here. It listens with HTTPS on 127.0.0.1 at the port named first on its command line, with a
 ' self-signed certificate that it makes at start, and serves the users and pools of the JSON file
-' named second: login, queryservice/DesktopSummaryView, desktop/get, queryservice/create (the
-' MachineDetailsView query on desktopData.id) and queryservice/delete.
+' named second, read anew for each request: login, queryservice/DesktopSummaryView, desktop/get,
+' queryservice/create (the MachineDetailsView query on desktopData.id) and queryservice/delete.
 Imports System.IO
 Imports System.Net
 Imports System.Net.Security
@@ -15,13 +15,13 @@ Imports System.Web.Script.Serialization
 
 Module ConnectionServer
     Private ReadOnly json As New JavaScriptSerializer
-    Private data As Dictionary(Of String, Object)
+    Private datafile As String
     ' Maps a session cookie to the CSRF token handed out with it.
     Private ReadOnly sessions As New Dictionary(Of String, String)
     Private ReadOnly queries As New HashSet(Of String)
 
     Sub Main(args As String())
-        data = json.Deserialize(Of Dictionary(Of String, Object))(File.ReadAllText(args(1)))
+        datafile = args(1)
         Dim certificate = MakeCertificate()
         Dim listener As New TcpListener(IPAddress.Loopback, CInt(args(0)))
         listener.Start()
@@ -85,6 +85,8 @@ Module ConnectionServer
     Private Function Answer(method As String, url As Uri, headers As Dictionary(Of String, String), body As String, ByRef status As String, ByRef extra As String) As String
         Dim path = url.AbsolutePath.Replace("/view-vlsi/rest/v1/", "")
         Dim id = Uri.UnescapeDataString(url.Query.Replace("?id=", ""))
+        ' The data file is read anew for every request, so an edit shows at the next call.
+        Dim data = json.Deserialize(Of Dictionary(Of String, Object))(File.ReadAllText(datafile))
         Dim pools As ArrayList = data("pools")
         If path = "login" And method = "POST" Then
             Dim login = json.Deserialize(Of Dictionary(Of String, String))(body)

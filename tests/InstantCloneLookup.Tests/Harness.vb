@@ -5,13 +5,14 @@ Imports Instant_Clone_Lookup
 Imports Instant_Clone_Lookup.My
 
 ''' <summary>
-''' Starts the Connection Server stand-in with the sample data for all tests, and points the vCenter
-''' stand-in at the sample inventory.
+''' Starts the Connection Server stand-in with a copy of the sample data, in Data, for all tests, and
+''' points the vCenter stand-in at the sample inventory.
 ''' </summary>
 Public Class StandIns
     Implements IDisposable
     Public ReadOnly Server As String
     Public ReadOnly Thumbprint As String
+    Public ReadOnly Data As String = Path.GetTempFileName()
     Private ReadOnly connectionserver As Process
 
     Public Sub New()
@@ -21,7 +22,8 @@ Public Class StandIns
         free.Start()
         Dim port = CType(free.LocalEndpoint, IPEndPoint).Port
         free.Stop()
-        connectionserver = Process.Start(New ProcessStartInfo("mono", "ConnectionServer.exe " & port & " """ & Path.Combine(stubs, "connserver.json") & """") With {
+        File.Copy(Path.Combine(stubs, "connserver.json"), Data, True)
+        connectionserver = Process.Start(New ProcessStartInfo("mono", "ConnectionServer.exe " & port & " """ & Data & """") With {
             .UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
         Thumbprint = connectionserver.StandardOutput.ReadLine().Split(" "c).Last()
         connectionserver.StandardOutput.ReadToEndAsync()
@@ -30,6 +32,7 @@ Public Class StandIns
 
     Public Sub Dispose() Implements IDisposable.Dispose
         connectionserver.Kill()
+        File.Delete(Data)
     End Sub
 End Class
 

@@ -1,3 +1,4 @@
+Imports System.IO
 Imports Instant_Clone_Lookup
 
 ''' <summary>Populate Data with both sample stand-ins, its options and the tree's controls.</summary>
@@ -47,10 +48,21 @@ Public Class TreeTests
             Assert.False(h.Form.ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.Checked)
             h.Populate(standins.Server)
             ' The pools come in Hashtable order, IC-Finance, IC-Support, IC-HR, IC-Lab, so the pairs interleave.
-            Assert.Equal({"Horizon Connection Server: " & standins.Server, "  Master VM: Win10-Gold Snapshot: Dec-Patch",
-                          "    Instant Clone Pool: IC-Finance", "    Instant Clone Pool: IC-HR",
-                          "  Master VM: Win7-Gold Snapshot: Legacy", "    Instant Clone Pool: IC-Support",
-                          "  Master VM: Win11-Gold Snapshot: Pilot", "    Instant Clone Pool: IC-Lab"}, h.Tree())
+            Dim expected = Function(snapshot As String) {"Horizon Connection Server: " & standins.Server, "  Master VM: Win10-Gold Snapshot: Dec-Patch",
+                                                          "    Instant Clone Pool: IC-Finance", "    Instant Clone Pool: IC-HR",
+                                                          "  Master VM: Win7-Gold Snapshot: " & snapshot, "    Instant Clone Pool: IC-Support",
+                                                          "  Master VM: Win11-Gold Snapshot: Pilot", "    Instant Clone Pool: IC-Lab"}
+            Assert.Equal(expected("Legacy"), h.Tree())
+            ' IC-Support moves to another snapshot on the server, and Populate shows the new one.
+            Dim sample = File.ReadAllText(standins.Data)
+            Try
+                File.WriteAllText(standins.Data, sample.Replace("/Base/Legacy", "/Base/Spring"))
+                h.Form.cmdPopTree.PerformClick()
+                h.Pump(Function() Not h.Form.t.IsAlive)
+                Assert.Equal(expected("Spring"), h.Tree())
+            Finally
+                File.WriteAllText(standins.Data, sample)
+            End Try
         End Using
     End Sub
 
