@@ -211,6 +211,7 @@ Partial Public Class Form1
             Dim responseStream As Stream = request.GetResponse().GetResponseStream()
             Dim reader As StreamReader = New StreamReader(responseStream)
             textData = reader.ReadToEnd()
+            reader.Close()
             Dim javascriptSerializer As JavaScriptSerializer = New JavaScriptSerializer()
             Select Case thequery
                 Case "DesktopByPool"
@@ -274,9 +275,9 @@ Partial Public Class Form1
 
 
         Catch ex As System.Net.WebException
-            ' Only TrustFailure is acted on. Any other WebException, including a non-success HTTP
-            ' status thrown by GetResponse, ends the call with no message. The failed request is
-            ' not retried; the user must repeat the action once the certificate is accepted.
+            ' TrustFailure shows the certificate. Any other WebException, including a non-success
+            ' HTTP status thrown by GetResponse, is shown in a message. The failed request is not
+            ' retried; the user must repeat the action once the certificate is accepted.
             If ex.Status = Net.WebExceptionStatus.TrustFailure Then
                 dlgCert.ShowDialog()
                 If dlgCert.DialogResult = System.Windows.Forms.DialogResult.OK Then
@@ -305,6 +306,8 @@ Partial Public Class Form1
                     MsgBox(ex.Status)
                     Exit Sub
                 End If
+            Else
+                Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Error Contacting Connection Server"))
             End If
         End Try
 

@@ -43,6 +43,8 @@ Public Class ConnectionTests
             h.Form.get_desktops("pool-finance")
             Assert.Empty(h.Form.apools)
             Assert.Empty(h.Form.htmasterandshapshot)
+            Assert.Equal({"Error Contacting Connection Server: The remote server returned an error: (401) Unauthorized.",
+                          "Error Contacting Connection Server: The remote server returned an error: (401) Unauthorized."}, h.Messages)
         End Using
     End Sub
 
