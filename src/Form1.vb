@@ -493,20 +493,20 @@ Partial Public Class Form1
     Sub get_replica_byhost(shost As String)
 
         Try
-            Dim filter8 As New Specialized.NameValueCollection
-            filter8.Add("Name", shost)
-            ' If the host name is not found, clustermor is Nothing, and the failure is swallowed
+            Dim hostfilter As New Specialized.NameValueCollection
+            hostfilter.Add("Name", shost)
+            ' If the host name is not found, hostmor is Nothing, and the failure is swallowed
             ' by the empty catch with whatever was already collected.
-            Dim clustermor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, filter8, Nothing)
+            Dim hostmor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
             '
             ' Now get machines in pool
             '
-            Dim namefilter14 As New Specialized.NameValueCollection
-            namefilter14.Add("name", "cp-replica")
-            Dim vms13 As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), clustermor.MoRef, namefilter14, Nothing)
+            Dim namefilter As New Specialized.NameValueCollection
+            namefilter.Add("name", "cp-replica")
+            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
 
             Dim vm As VirtualMachine
-            For Each vm In vms13
+            For Each vm In vms
                 If Not alistofreplicas.Contains(vm.Name) Then
                     Dim sreplicatemp = vm.Config.DatastoreUrl.ToString
                     alistofreplicas.Add(vm.Name & "|" & sreplicatemp)
@@ -524,19 +524,19 @@ Partial Public Class Form1
 
     Sub get_templates_byhost(shost As String, UUID As String)
         Try
-            Dim filter8 As New Specialized.NameValueCollection
-            filter8.Add("Name", shost)
-            Dim clustermor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, filter8, Nothing)
+            Dim hostfilter As New Specialized.NameValueCollection
+            hostfilter.Add("Name", shost)
+            Dim hostmor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
             '
             ' Now get machines in pool
             '
-            Dim namefilter14 As New Specialized.NameValueCollection
-            namefilter14.Add("name", "cp-template")
+            Dim namefilter As New Specialized.NameValueCollection
+            namefilter.Add("name", "cp-template")
             Dim vm As VirtualMachine
             Dim shostname As String = ""
             Dim serparamunencoded As Array
-            Dim vms13 As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), clustermor.MoRef, namefilter14, Nothing)
-            For Each vm In vms13
+            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
+            For Each vm In vms
                 ' The host name is reset for each VM so one template's guestinfo.hostName is not
                 ' carried over to the next.
                 shostname = ""
@@ -568,20 +568,20 @@ Partial Public Class Form1
     Function get_parent_byhost(shost As String) As ArrayList
         Dim atemparents As New ArrayList
         Try
-            Dim filter8 As New Specialized.NameValueCollection
-            filter8.Add("Name", shost)
-            Dim clustermor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, filter8, Nothing)
+            Dim hostfilter As New Specialized.NameValueCollection
+            hostfilter.Add("Name", shost)
+            Dim hostmor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
             '
             ' Now get machines in pool
             '
-            Dim namefilter14 As New Specialized.NameValueCollection
-            namefilter14.Add("name", "cp-parent")
+            Dim namefilter As New Specialized.NameValueCollection
+            namefilter.Add("name", "cp-parent")
             Dim vm As VirtualMachine
-            Dim vms13 As New List(Of EntityViewBase)
-            vms13 = c.FindEntityViews(GetType(VirtualMachine), clustermor.MoRef, namefilter14, Nothing)
+            Dim vms As New List(Of EntityViewBase)
+            vms = c.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
 
 
-            For Each vm In vms13
+            For Each vm In vms
                 atemparents.Add(vm.Name)
 
             Next
@@ -691,11 +691,11 @@ Partial Public Class Form1
         Try
             Dim adatacenters As New ArrayList
             ' Nothing is returned on failure, and the outer Try in poptree reports the error.
-            Dim clustermors As List(Of EntityViewBase) = c.FindEntityViews(GetType(Datacenter), Nothing, Nothing, Nothing)
-            Dim clustermor As Datacenter
-            For Each entity In clustermors
-                clustermor = entity
-                adatacenters.Add(clustermor.Name)
+            Dim datacentermors As List(Of EntityViewBase) = c.FindEntityViews(GetType(Datacenter), Nothing, Nothing, Nothing)
+            Dim datacentermor As Datacenter
+            For Each entity In datacentermors
+                datacentermor = entity
+                adatacenters.Add(datacentermor.Name)
             Next
             Return adatacenters
         Catch ex As Exception
@@ -710,9 +710,9 @@ Partial Public Class Form1
             Dim filter As New Specialized.NameValueCollection
             filter.Add("Name", dcname)
             ' The datacenter is found by name, and the first match is used.
-            Dim datacentermors As EntityViewBase = c.FindEntityView(GetType(Datacenter), Nothing, filter, Nothing)
+            Dim datacentermor As EntityViewBase = c.FindEntityView(GetType(Datacenter), Nothing, filter, Nothing)
             Dim clustermor As ClusterComputeResource
-            Dim clustermors As List(Of EntityViewBase) = c.FindEntityViews(GetType(ClusterComputeResource), datacentermors.MoRef, Nothing, Nothing)
+            Dim clustermors As List(Of EntityViewBase) = c.FindEntityViews(GetType(ClusterComputeResource), datacentermor.MoRef, Nothing, Nothing)
             For Each entity In clustermors
                 clustermor = entity
                 aclusters.Add(clustermor.Name)
@@ -749,19 +749,19 @@ Partial Public Class Form1
         '
         Dim ahosts As New ArrayList
         Try
-            Dim filter8 As New Specialized.NameValueCollection
-            filter8.Add("Name", clustername)
-            Dim clustermor As EntityViewBase = c.FindEntityView(GetType(ClusterComputeResource), Nothing, filter8, Nothing)
+            Dim clusterfilter As New Specialized.NameValueCollection
+            clusterfilter.Add("Name", clustername)
+            Dim clustermor As EntityViewBase = c.FindEntityView(GetType(ClusterComputeResource), Nothing, clusterfilter, Nothing)
             '
             ' Now get hosts in the cluster
             '
-            Dim vm As HostSystem
-            Dim vms13 As List(Of EntityViewBase) = c.FindEntityViews(GetType(HostSystem), clustermor.MoRef, Nothing, Nothing)
-            For Each vm In vms13
-                ahosts.Add(vm.Name)
+            Dim hostmor As HostSystem
+            Dim hostmors As List(Of EntityViewBase) = c.FindEntityViews(GetType(HostSystem), clustermor.MoRef, Nothing, Nothing)
+            For Each hostmor In hostmors
+                ahosts.Add(hostmor.Name)
                 ' This is a side effect the tree depends on: hthosts must hold each host's
                 ' MoRef-to-name entry before parent nodes are labelled.
-                If Not hthosts.ContainsKey(vm.MoRef.ToString) Then hthosts.Add(vm.MoRef.ToString, vm.Name)
+                If Not hthosts.ContainsKey(hostmor.MoRef.ToString) Then hthosts.Add(hostmor.MoRef.ToString, hostmor.Name)
             Next
 
         Catch ex As Exception
