@@ -9,7 +9,7 @@ Imports System.IO
 ''' VMWare Horizon View Cloned VM to Master VM and Snapshot Tool
 ''' </summary>
 Partial Public Class Form1
-    Public c As New VimClientImpl
+    Public vimclient As New VimClientImpl
     Public cclient As VimClient
     Public conn As ServiceContent
     Public us As New UserSession
@@ -62,7 +62,7 @@ Partial Public Class Form1
     ''' Maps a template VM name to its guestinfo.hostName.
     ''' </summary>
     Public httemplates As New Hashtable
-    Public t As Threading.Thread
+    Public poptreethread As Threading.Thread
     Public bcs As Boolean = False
     Public bvc As Boolean = False
     Public bshowalldcs As Boolean = False
@@ -255,21 +255,21 @@ Partial Public Class Form1
                     ' "/DC1/host/ClusterA" gives "ClusterA", and parentVmPath "/DC1/vm/Gold" gives
                     ' "Gold".
                     Dim ahostpath = Split(thedesktop(0).automatedDesktopData.virtualCenterNamesData.hostOrClusterPath, "/")
-                    Dim hosptsize As Integer = ahostpath.Length - 1
-                    Dim achecksnap() = Split(parentvmpath, "/")
-                    Dim checksnapsize As Integer = achecksnap.Length - 1
-                    parentvmpath = achecksnap(checksnapsize)
+                    Dim hostpathsize As Integer = ahostpath.Length - 1
+                    Dim aparentvmpath() = Split(parentvmpath, "/")
+                    Dim parentvmpathsize As Integer = aparentvmpath.Length - 1
+                    parentvmpath = aparentvmpath(parentvmpathsize)
                     ' get_UUID returns Nothing when no VM has that name or the lookup fails, and
                     ' Nothing is stored as the pool's UUID.
                     Dim uuid As String = get_UUID(parentvmpath)
                     If Not htuuid.Contains(pname) Then htuuid.Add(pname, uuid)
-                    Dim aclusterpath = Split(snappath, "/")
-                    Dim clustersize As Integer = aclusterpath.Length - 1
-                    snappath = aclusterpath(clustersize)
+                    Dim asnappath = Split(snappath, "/")
+                    Dim snappathsize As Integer = asnappath.Length - 1
+                    snappath = asnappath(snappathsize)
                     ' The tables are keyed by pool name, and the first value wins. cmdPopTree_Click
                     ' clears htuuid, hticclustername and htmasterandshapshot before it reads the
                     ' pools again.
-                    If Not hticclustername.Contains(pname) Then hticclustername.Add(pname, ahostpath(hosptsize))
+                    If Not hticclustername.Contains(pname) Then hticclustername.Add(pname, ahostpath(hostpathsize))
                     If Not htmasterandshapshot.ContainsKey(pname) Then htmasterandshapshot.Add(pname, parentvmpath & "|" & snappath)
             End Select
 
@@ -388,15 +388,15 @@ Partial Public Class Form1
         '
         'Check to see if we already have this cert
         '
-        Dim ssvc As String = ""
+        Dim strustedcert As String = ""
         Dim sthumb As String = ""
         sthumb = certificate.GetCertHashString()
 
 
         ' The match is an exact string comparison against the hex strings GetCertHashString
         ' produced earlier. Both sides come from the same method, so their format agrees.
-        For Each ssvc In Form1.atrustedcerts
-            If ssvc = sthumb Then
+        For Each strustedcert In Form1.atrustedcerts
+            If strustedcert = sthumb Then
                 dlgCert.lblIssuedBy.Text = "Issued By: " & certificate.Issuer
                 dlgCert.lblIssuedto.Text = "Issued To: " & certificate.Subject
                 dlgCert.lblsn.Text = "Serial Number: " & certificate.GetSerialNumberString
@@ -478,7 +478,7 @@ Partial Public Class Form1
             htlistofparents.Clear()
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", "cp-parent")
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
             Dim entity As VirtualMachine
             For Each entity In vms
                 ' Hashtable.Add throws on a duplicate VM name, and the catch then reports the
@@ -497,13 +497,13 @@ Partial Public Class Form1
             hostfilter.Add("Name", shost)
             ' If the host name is not found, hostmor is Nothing, and the failure is swallowed
             ' by the empty catch with whatever was already collected.
-            Dim hostmor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
+            Dim hostmor As EntityViewBase = vimclient.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
             '
             ' Now get machines in pool
             '
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", "cp-replica")
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
 
             Dim vm As VirtualMachine
             For Each vm In vms
@@ -526,7 +526,7 @@ Partial Public Class Form1
         Try
             Dim hostfilter As New Specialized.NameValueCollection
             hostfilter.Add("Name", shost)
-            Dim hostmor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
+            Dim hostmor As EntityViewBase = vimclient.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
             '
             ' Now get machines in pool
             '
@@ -535,7 +535,7 @@ Partial Public Class Form1
             Dim vm As VirtualMachine
             Dim shostname As String = ""
             Dim serparamunencoded As Array
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
             For Each vm In vms
                 ' The host name is reset for each VM so one template's guestinfo.hostName is not
                 ' carried over to the next.
@@ -570,7 +570,7 @@ Partial Public Class Form1
         Try
             Dim hostfilter As New Specialized.NameValueCollection
             hostfilter.Add("Name", shost)
-            Dim hostmor As EntityViewBase = c.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
+            Dim hostmor As EntityViewBase = vimclient.FindEntityView(GetType(HostSystem), Nothing, hostfilter, Nothing)
             '
             ' Now get machines in pool
             '
@@ -578,7 +578,7 @@ Partial Public Class Form1
             namefilter.Add("name", "cp-parent")
             Dim vm As VirtualMachine
             Dim vms As New List(Of EntityViewBase)
-            vms = c.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
+            vms = vimclient.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
 
 
             For Each vm In vms
@@ -603,7 +603,7 @@ Partial Public Class Form1
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", pname)
             Dim entity As VirtualMachine
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
             For Each entity In vms
                 Dim replicauuid As String = ""
                 Dim parentdatastore As String = ""
@@ -628,8 +628,8 @@ Partial Public Class Form1
                                         ' is the same form hthosts is keyed by. This lets the tree
                                         ' translate it to a host name later.
                                         Dim parenthost = entity.Runtime.Host.ToString
-                                        Dim parentvirtualcenter = entity.Config.DatastoreUrl(0).Name.ToString
-                                        parentdatastore = parentname & "|" & parenthost & "|" & parentvirtualcenter
+                                        Dim sdatastore = entity.Config.DatastoreUrl(0).Name.ToString
+                                        parentdatastore = parentname & "|" & parenthost & "|" & sdatastore
                                     End If
                                 End If
                             Next
@@ -671,7 +671,7 @@ Partial Public Class Form1
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", pname)
             Dim entity As VirtualMachine
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
             For Each entity In vms
                 Dim parentuuid As String = entity.Config.InstanceUuid
                 Return parentuuid
@@ -691,7 +691,7 @@ Partial Public Class Form1
         Try
             Dim adatacenters As New ArrayList
             ' Nothing is returned on failure, and the outer Try in poptree reports the error.
-            Dim datacentermors As List(Of EntityViewBase) = c.FindEntityViews(GetType(Datacenter), Nothing, Nothing, Nothing)
+            Dim datacentermors As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(Datacenter), Nothing, Nothing, Nothing)
             Dim datacentermor As Datacenter
             For Each entity In datacentermors
                 datacentermor = entity
@@ -710,9 +710,9 @@ Partial Public Class Form1
             Dim filter As New Specialized.NameValueCollection
             filter.Add("Name", dcname)
             ' The datacenter is found by name, and the first match is used.
-            Dim datacentermor As EntityViewBase = c.FindEntityView(GetType(Datacenter), Nothing, filter, Nothing)
+            Dim datacentermor As EntityViewBase = vimclient.FindEntityView(GetType(Datacenter), Nothing, filter, Nothing)
             Dim clustermor As ClusterComputeResource
-            Dim clustermors As List(Of EntityViewBase) = c.FindEntityViews(GetType(ClusterComputeResource), datacentermor.MoRef, Nothing, Nothing)
+            Dim clustermors As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(ClusterComputeResource), datacentermor.MoRef, Nothing, Nothing)
             For Each entity In clustermors
                 clustermor = entity
                 aclusters.Add(clustermor.Name)
@@ -728,7 +728,7 @@ Partial Public Class Form1
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", "cp-replica")
             Dim entity As VirtualMachine
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
             For Each entity In vms
                 If tempguid = entity.Config.InstanceUuid.ToString Then
                     Return entity.Name
@@ -751,12 +751,12 @@ Partial Public Class Form1
         Try
             Dim clusterfilter As New Specialized.NameValueCollection
             clusterfilter.Add("Name", clustername)
-            Dim clustermor As EntityViewBase = c.FindEntityView(GetType(ClusterComputeResource), Nothing, clusterfilter, Nothing)
+            Dim clustermor As EntityViewBase = vimclient.FindEntityView(GetType(ClusterComputeResource), Nothing, clusterfilter, Nothing)
             '
             ' Now get hosts in the cluster
             '
             Dim hostmor As HostSystem
-            Dim hostmors As List(Of EntityViewBase) = c.FindEntityViews(GetType(HostSystem), clustermor.MoRef, Nothing, Nothing)
+            Dim hostmors As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(HostSystem), clustermor.MoRef, Nothing, Nothing)
             For Each hostmor In hostmors
                 ahosts.Add(hostmor.Name)
                 ' This is a side effect the tree depends on: hthosts must hold each host's
@@ -776,7 +776,7 @@ Partial Public Class Form1
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", "*")
             Dim entity As VirtualMachine
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
             For Each entity In vms
                 If tempguid = entity.Config.InstanceUuid.ToString Then
                     Return entity.Name
@@ -800,7 +800,7 @@ Partial Public Class Form1
         htmasterandshapshot.Clear()
         chkExpandAll.CheckState = CheckState.Unchecked
         PictureBox1.Visible = True
-        t = New Threading.Thread(AddressOf poptree)
+        poptreethread = New Threading.Thread(AddressOf poptree)
         ' getpools and get_desktops run synchronously on the UI thread before the worker starts.
         ' They fill apools, htuuid, hticclustername and htmasterandshapshot, which poptree reads.
         getpools()
@@ -810,7 +810,7 @@ Partial Public Class Form1
         Next
         ' poptree runs on this worker thread, and every control it touches, message boxes
         ' included, is reached through Invoke.
-        t.Start()
+        poptreethread.Start()
 
     End Sub
 
@@ -819,7 +819,7 @@ Partial Public Class Form1
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", svm)
             Dim entity As VirtualMachine
-            Dim vms As List(Of EntityViewBase) = c.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
 
 
             For Each entity In vms
@@ -837,9 +837,9 @@ Partial Public Class Form1
                             replicauuid = ev.Value
                             ' This is the name of the VM's first DatastoreUrl entry, paired with
                             ' the replica UUID as "uuid|datastore".
-                            Dim replicavirtualcenter = entity.Config.DatastoreUrl(0).Name.ToString
+                            Dim replicadatastore = entity.Config.DatastoreUrl(0).Name.ToString
                             If Not alistofreplicas.Contains(get_replica_name(replicauuid)) Then alistofreplicas.Add(get_replica_name(replicauuid))
-                            If Not areplica.Contains(replicauuid & "|" & replicavirtualcenter) Then areplica.Add(replicauuid & "|" & replicavirtualcenter)
+                            If Not areplica.Contains(replicauuid & "|" & replicadatastore) Then areplica.Add(replicauuid & "|" & replicadatastore)
                     End Select
                 Next
             Next
@@ -866,7 +866,7 @@ Partial Public Class Form1
             Dim atemplist As New ArrayList
             Dim serverint As New TreeNode
             Dim masterr As New TreeNode
-            Dim myarray As New ArrayList
+            Dim amappedpools As New ArrayList
             ' Replica UUID-to-name entries are rebuilt on every run.
             htreplicatoname.Clear()
 
@@ -882,17 +882,17 @@ Partial Public Class Form1
                                      ' lambda is ready to use on the next line.
                                      serverint = TV_IC.Nodes.Add("Horizon Connection Server: " & txtConnServer.Text, "Horizon Connection Server: " & txtConnServer.Text, 9, 9)
                                  End Sub)
-                    Dim ahuuid() As String
-                    Dim mycollectuuid As New ArrayList
-                    For Each ededi As DictionaryEntry In htmasterandshapshot
-                        ahuuid = Split(ededi.Value, "|")
-                        Dim smastervm As String = ahuuid(0)
-                        Dim ssnapshot As String = ahuuid(1)
-                        Dim d2pool As String = ededi.Key
+                    Dim amastersnap() As String
+                    Dim amastersnaps As New ArrayList
+                    For Each poolentry As DictionaryEntry In htmasterandshapshot
+                        amastersnap = Split(poolentry.Value, "|")
+                        Dim smastervm As String = amastersnap(0)
+                        Dim ssnapshot As String = amastersnap(1)
+                        Dim spoolname As String = poolentry.Key
                         ' Pools sharing an identical master and snapshot pair get a single Master
                         ' VM node.
-                        If Not mycollectuuid.Contains(ededi.Value) Then
-                            mycollectuuid.Add(ededi.Value)
+                        If Not amastersnaps.Contains(poolentry.Value) Then
+                            amastersnaps.Add(poolentry.Value)
                             TV_IC.Invoke(Sub()
                                              masterr = serverint.Nodes.Add("Master VM: " & smastervm & " Snapshot: " & ssnapshot, "Master VM: " & smastervm & " Snapshot: " & ssnapshot, 2, 2)
                                          End Sub)
@@ -901,9 +901,9 @@ Partial Public Class Form1
                         End If
                         For Each p In apools
                             Dim apool = Split(p, "|")
-                            If d2pool = apool(0) Then
+                            If spoolname = apool(0) Then
                                 TV_IC.Invoke(Sub()
-                                                 poolr = masterr.Nodes.Add("Instant Clone Pool: " & d2pool, "Instant Clone Pool: " & d2pool, 1, 1)
+                                                 poolr = masterr.Nodes.Add("Instant Clone Pool: " & spoolname, "Instant Clone Pool: " & spoolname, 1, 1)
                                              End Sub)
 
                             End If
@@ -930,7 +930,7 @@ Partial Public Class Form1
 
             Try
 
-                For Each vm In get_datacenters()
+                For Each thedatacenter In get_datacenters()
                     '
                     ' For each datacenter, process the clusters that are in it.
                     '
@@ -942,10 +942,10 @@ Partial Public Class Form1
                     alistoftemplates.Clear()
                     alistofparents.Clear()
                     dicparents.Clear()
-                    Dim idcpools As Integer = myarray.Count
+                    Dim idcpools As Integer = amappedpools.Count
 
                     TV_IC.Invoke(Sub()
-                                     dc = vcint.Nodes.Add("Data Center: " & vm, "Data Center: " & vm, 3, 3)
+                                     dc = vcint.Nodes.Add("Data Center: " & thedatacenter, "Data Center: " & thedatacenter, 3, 3)
                                  End Sub)
                     '
                     ' Expand Tree in Case there's a long delay
@@ -953,7 +953,7 @@ Partial Public Class Form1
                     TV_IC.Invoke(Sub() vcint.Expand())
 
                     Try
-                        For Each thecluster In get_clusters_by_dc(vm.ToString)
+                        For Each thecluster In get_clusters_by_dc(thedatacenter.ToString)
 
                             TV_IC.Invoke(Sub()
                                              clusterc = dc.Nodes.Add("Cluster: " & thecluster, "Cluster: " & thecluster, 6, 6)
@@ -1024,9 +1024,9 @@ Partial Public Class Form1
                                     If hticclustername(apool(0)) = thecluster Then
 
                                         httemplatemapping.Clear()
-                                        ' myarray counts every mapped pool, and when it stays
+                                        ' amappedpools counts every mapped pool, and when it stays
                                         ' empty a "no pools" node is added at the end.
-                                        myarray.Add(apool(0))
+                                        amappedpools.Add(apool(0))
                                         atemplate.Clear()
                                         areplica.Clear()
                                         atemplist.Clear()
@@ -1075,10 +1075,10 @@ Partial Public Class Form1
                                         '  Now populate TV_IC....
                                         '
                                         Try
-                                            Dim asnaps = htmasterandshapshot(apool(0))
-                                            Dim ahtemplatemapping = Split(asnaps, "|")
+                                            Dim smastersnap = htmasterandshapshot(apool(0))
+                                            Dim amastersnap = Split(smastersnap, "|")
                                             TV_IC.Invoke(Sub()
-                                                             poolr = clusterc.Nodes.Add("OK", "IC Pool: " & apool(0) & " (Master VM: " & ahtemplatemapping(0) & ")(Snapshot Name: " & ahtemplatemapping(1) & ")", 1)
+                                                             poolr = clusterc.Nodes.Add("OK", "IC Pool: " & apool(0) & " (Master VM: " & amastersnap(0) & ")(Snapshot Name: " & amastersnap(1) & ")", 1)
                                                          End Sub)
 
                                         Catch ex As Exception
@@ -1105,30 +1105,30 @@ Partial Public Class Form1
                                         End Try
 
                                         Try
-                                            For Each ev In areplica
-                                                Dim replicafilename = Split(ev, "|")
-                                                Dim sreplicafilename As String = ""
-                                                sreplicafilename = htreplicatoname(replicafilename(0))
-                                                If alistofreplicas.Contains(sreplicafilename) Then alistofreplicas.Remove(sreplicafilename)
+                                            For Each sreplicaentry In areplica
+                                                Dim areplicaentry = Split(sreplicaentry, "|")
+                                                Dim sreplicaname As String = ""
+                                                sreplicaname = htreplicatoname(areplicaentry(0))
+                                                If alistofreplicas.Contains(sreplicaname) Then alistofreplicas.Remove(sreplicaname)
 
                                                 If Not templater Is Nothing Then
                                                     TV_IC.Invoke(Sub()
-                                                                     replicar = templater.Nodes.Add("OK", "Replica: " & sreplicafilename & " (Datastore: " & replicafilename(1) & ")", 2)
+                                                                     replicar = templater.Nodes.Add("OK", "Replica: " & sreplicaname & " (Datastore: " & areplicaentry(1) & ")", 2)
                                                                  End Sub)
                                                 End If
                                                 ' Every parent found in this cluster is checked, and
                                                 ' get_parent_VM_Details keeps only those whose
                                                 ' master UUID equals this pool's.
-                                                For Each ev2 In alistofparents
+                                                For Each sparentname In alistofparents
                                                     '
                                                     '  Get a list of parents tied to this replica and then get their details.
                                                     '
-                                                    get_parent_VM_Details(ahtuuid, ev2)
+                                                    get_parent_VM_Details(ahtuuid, sparentname)
                                                 Next
                                                 '
                                                 '  Now let's populate our TV_IC
                                                 '
-                                                Dim sreplica As String = replicafilename(0)
+                                                Dim sreplica As String = areplicaentry(0)
                                                 Dim colguid2replica As New ArrayList
                                                 ' The key here is the replica UUID, the same key
                                                 ' get_parent_VM_Details used when filling
@@ -1211,7 +1211,7 @@ Partial Public Class Form1
 
                     ' When none of this datacenter's clusters has matched a pool, the
                     ' datacenter node is removed unless all datacenters are to be shown.
-                    If myarray.Count = idcpools Then
+                    If amappedpools.Count = idcpools Then
                         If bshowalldcs = True Then
                             Invoke(Sub() lblstatus.Text = "Showing All Datacenters - Go to Options to Change")
                         Else
@@ -1229,7 +1229,7 @@ Partial Public Class Form1
             End Try
 
             ' This is reached when no pool matched any cluster in any datacenter.
-            If myarray.Count = 0 Then
+            If amappedpools.Count = 0 Then
                 TV_IC.Invoke(Sub()
                                  poolr = vcint.Nodes.Add("OK", "No Instant Clone Pools Found in this Virtual Center", 1, 1)
                              End Sub)
@@ -1304,9 +1304,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem.Click
-        Dim x As VariantType = MsgBox("Are you sure you want to exit?", vbQuestion + vbYesNo, "Exit?")
+        Dim answer As VariantType = MsgBox("Are you sure you want to exit?", vbQuestion + vbYesNo, "Exit?")
         ' End stops the process at once without raising the form's closing events.
-        If x = vbYes Then
+        If answer = vbYes Then
             End
         End If
     End Sub

@@ -136,7 +136,7 @@ Public Class Harness
         ' Populate's worker must reach every control through Invoke.
         Control.CheckForIllegalCrossThreadCalls = True
         Form.cmdPopTree.PerformClick()
-        Pump(Function() Not Form.t.IsAlive)
+        Pump(Function() Not Form.poptreethread.IsAlive)
     End Sub
 
     ''' <summary>The tree's node texts, indented two spaces a level.</summary>

@@ -58,7 +58,7 @@ Public Class TreeTests
             Try
                 File.WriteAllText(standins.Data, sample.Replace("/Base/Legacy", "/Base/Spring"))
                 h.Form.cmdPopTree.PerformClick()
-                h.Pump(Function() Not h.Form.t.IsAlive)
+                h.Pump(Function() Not h.Form.poptreethread.IsAlive)
                 Assert.Equal(expected("Spring"), h.Tree())
             Finally
                 File.WriteAllText(standins.Data, sample)
