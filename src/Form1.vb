@@ -388,14 +388,12 @@ Partial Public Class Form1
         '
         'Check to see if we already have this cert
         '
-        Dim strustedcert As String = ""
-        Dim sthumb As String = ""
-        sthumb = certificate.GetCertHashString()
+        Dim sthumb As String = certificate.GetCertHashString()
 
 
         ' The match is an exact string comparison against the hex strings GetCertHashString
         ' produced earlier. Both sides come from the same method, so their format agrees.
-        For Each strustedcert In Form1.atrustedcerts
+        For Each strustedcert As String In Form1.atrustedcerts
             If strustedcert = sthumb Then
                 dlgCert.lblIssuedBy.Text = "Issued By: " & certificate.Issuer
                 dlgCert.lblIssuedto.Text = "Issued To: " & certificate.Subject
@@ -508,8 +506,7 @@ Partial Public Class Form1
             Dim vm As VirtualMachine
             For Each vm In vms
                 If Not alistofreplicas.Contains(vm.Name) Then
-                    Dim sreplicatemp = vm.Config.DatastoreUrl.ToString
-                    alistofreplicas.Add(vm.Name & "|" & sreplicatemp)
+                    alistofreplicas.Add(vm.Name & "|" & vm.Config.DatastoreUrl.ToString)
                 End If
                 ' The first name seen for each replica instance UUID is kept.
                 If Not htreplicatoname.ContainsKey(vm.Config.InstanceUuid.ToString) Then
@@ -577,8 +574,7 @@ Partial Public Class Form1
             Dim namefilter As New Specialized.NameValueCollection
             namefilter.Add("name", "cp-parent")
             Dim vm As VirtualMachine
-            Dim vms As New List(Of EntityViewBase)
-            vms = vimclient.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
+            Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), hostmor.MoRef, namefilter, Nothing)
 
 
             For Each vm In vms
@@ -644,12 +640,10 @@ Partial Public Class Form1
                             aparents1.Add(parentdatastore)
                             dicparents(replicauuid) = aparents1
                         End If
-                        aparents1 = Nothing
                     Else
                         Dim aparents1 As New ArrayList
                         aparents1.Add(parentdatastore)
                         dicparents.Add(replicauuid, aparents1)
-                        aparents1 = Nothing
                     End If
                 End If
                 ' The Return sits inside the loop, so only the first VM matching pname is
@@ -673,8 +667,7 @@ Partial Public Class Form1
             Dim entity As VirtualMachine
             Dim vms As List(Of EntityViewBase) = vimclient.FindEntityViews(GetType(VirtualMachine), Nothing, namefilter, Nothing)
             For Each entity In vms
-                Dim parentuuid As String = entity.Config.InstanceUuid
-                Return parentuuid
+                Return entity.Config.InstanceUuid
             Next
 
         Catch ex As Exception
@@ -953,7 +946,7 @@ Partial Public Class Form1
                     TV_IC.Invoke(Sub() vcint.Expand())
 
                     Try
-                        For Each thecluster In get_clusters_by_dc(thedatacenter.ToString)
+                        For Each thecluster In get_clusters_by_dc(thedatacenter)
 
                             TV_IC.Invoke(Sub()
                                              clusterc = dc.Nodes.Add("Cluster: " & thecluster, "Cluster: " & thecluster, 6, 6)
@@ -966,9 +959,7 @@ Partial Public Class Form1
                             alistoftemplates.Clear()
                             alistofreplicas.Clear()
                             alistofparents.Clear()
-                            Dim templatename As String = ""
                             Dim ahosts As New ArrayList
-                            ahosts.Clear()
                             Dim shost As String = ""
                             '
                             ' Expand Tree in Case there's a long delay
@@ -982,19 +973,17 @@ Partial Public Class Form1
                                 ahosts.Add(h)
                             Next
 
-                            shost = ""
                             '
                             ' for each host in ahosts, get any parents and replicas
                             '
                             Try
-                                ' alistofparents serves both the parent lookup at 951 and the
+                                ' alistofparents serves both the parent lookup for each pool and the
                                 ' orphan listing below.
                                 For Each shost In ahosts
                                     '
                                     '  Get all parents, put into alistofparents (used for orphaned parent search) and get_parent_byhost(shost)
                                     '
-                                    Dim alistofparentsbyhost As New ArrayList
-                                    alistofparentsbyhost = get_parent_byhost(shost)
+                                    Dim alistofparentsbyhost As ArrayList = get_parent_byhost(shost)
                                     If alistofparentsbyhost.Count = 0 Then
                                     Else
                                         alistofparents.AddRange(alistofparentsbyhost)
@@ -1107,8 +1096,7 @@ Partial Public Class Form1
                                         Try
                                             For Each sreplicaentry In areplica
                                                 Dim areplicaentry = Split(sreplicaentry, "|")
-                                                Dim sreplicaname As String = ""
-                                                sreplicaname = htreplicatoname(areplicaentry(0))
+                                                Dim sreplicaname As String = htreplicatoname(areplicaentry(0))
                                                 If alistofreplicas.Contains(sreplicaname) Then alistofreplicas.Remove(sreplicaname)
 
                                                 If Not templater Is Nothing Then
@@ -1152,7 +1140,6 @@ Partial Public Class Form1
                                                         End If
                                                     End If
                                                 Next
-                                                colguid2replica = Nothing
                                             Next
 
                                         Catch ex As Exception
@@ -1185,8 +1172,7 @@ Partial Public Class Form1
 
                                     End If
 
-                                    Dim x As Integer = vcint.Nodes.Count
-                                    For i As Integer = 0 To x - 1
+                                    For i As Integer = 0 To vcint.Nodes.Count - 1
                                         TV_IC.Invoke(Sub() vcint.Nodes.Item(i).Expand())
 
                                     Next
@@ -1304,7 +1290,7 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ExitToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ExitToolStripMenuItem.Click
-        Dim answer As VariantType = MsgBox("Are you sure you want to exit?", vbQuestion + vbYesNo, "Exit?")
+        Dim answer As MsgBoxResult = MsgBox("Are you sure you want to exit?", vbQuestion + vbYesNo, "Exit?")
         ' End stops the process at once without raising the form's closing events.
         If answer = vbYes Then
             End
@@ -1334,8 +1320,7 @@ Partial Public Class Form1
     Private Sub CopyValueToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles CopyValueToolStripMenuItem.Click
         ' With no node selected the errors are skipped and nothing is copied.
         On Error Resume Next
-        Dim savenode As String = TV_IC.SelectedNode.Text
-        Clipboard.SetText(savenode)
+        Clipboard.SetText(TV_IC.SelectedNode.Text)
     End Sub
 
     Private Sub ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ShowDataCentersWithNoInstantClonePoolsToolStripMenuItem.Click
